@@ -214,6 +214,7 @@ Public Class SAFAction
 
                 ' If current action is running, assign appropriate values.
                 If oAction.State = ActionInfo.ActionStateEnum.eRunning Then
+                    If oAction.NotifyMax > 0 Then iNotifyValue = oAction.NotifyValue * 100 \ oAction.NotifyMax
 
                     ' Go on with current value
                     If fAgent.Max <> oAction.NotifyMax Then
@@ -241,6 +242,7 @@ Public Class SAFAction
                     fAgent.AddMessage(oAction.SessionID, oAction.MsgBoxMessage)
                     fAgent.NotifyMessage = oAction.NotifyMessage
                     NoAction = True
+                    Index += 1
                 Else
                     If oAction.State = ActionInfo.ActionStateEnum.eCompleted Then
                         'Is it completed because of cancellation?
@@ -353,7 +355,7 @@ Public Class SAFAction
     End Function
 
     Private Function MsgBox(callerID As Integer, Prompt As String, Optional Buttons As SAFMsgBoxStyle = SAFMsgBoxStyle.MsgBoxOK, Optional Title As String = "", Optional ByVal Helpfile As String = "", Optional ByVal Context As Integer = 0) As SAFTypeLibNET.SAFMsgBoxResult Implements SAFTypeLibNET.ISAFCallback.MsgBox
-        'Not yet implemented
+        Return SAFMsgBox(Prompt, Buttons, Title, Helpfile, Context)
     End Function
 
     Private Function ISAFCallback_Notify(callerID As Integer, eNotify As enuSAFNotifies, Optional sMessage As String = "", Optional vParam As Object = Nothing) As Boolean Implements SAFTypeLibNET.ISAFCallback.Notify

@@ -81,7 +81,7 @@ Friend Class frmMsgBox
 	
     Private Sub frmMsgBox_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
 		On Error Resume Next
-        If (mButtons And MsgBoxStyle.DefaultButton1) = MsgBoxStyle.DefaultButton1 Then
+        If (mButtons And 768) = MsgBoxStyle.DefaultButton1 Then
             mDefaultButton = "cmdYes"
         ElseIf (mButtons And MsgBoxStyle.DefaultButton2) = MsgBoxStyle.DefaultButton2 Then
             ' tShowHelp is the 1-based slot of the Help button. When it matches the default slot,

@@ -126,6 +126,8 @@ SAFInit_Error:
     End Function
 
     Public Sub SetActionInfo(Action As ActionInfo)
+        ' Busy from here on, as the host posts StartWork to another thread and polls IsReady at once.
+        bReady = False
         mAction = Action
     End Sub
 
@@ -167,7 +169,8 @@ SAFInit_Error:
 
         If Not bLogged Then
             mLastErrorDescription = ""
-            If Logon(DBSource, Username, Password, DBType, UIStrings.SAFLang) <> 0 Then
+            mAction.ErrorNumber = Logon(DBSource, Username, Password, DBType, UIStrings.SAFLang)
+            If mAction.ErrorNumber <> 0 Then
                 mAction.ErrorDescription = "LogonFailed" & vbCrLf & mLastErrorDescription
                 mAction.State = ActionInfo.ActionStateEnum.eError
                 GoTo Finish
