@@ -15,18 +15,16 @@ Namespace Global.SAFServer
         ''' </summary>
         Public Const ErrNoUser As Integer = vbObjectError + 600
 
-        Private mAttributes As New Dictionary(Of SAFServerAttributeEnum, Object)
+        Private mAttributes As New SAFParams
         Private mConnect As SAFConnect
         Private mAppName As String
 
         Public Property Attributes(Attribute As SAFServerAttributeEnum) As Object Implements ISAFServer.Attributes
             Get
-                Dim v As Object = Nothing
-                mAttributes.TryGetValue(Attribute, v)
-                Return v
+                Return mAttributes.Value(Attribute.ToString())
             End Get
             Set(v As Object)
-                mAttributes(Attribute) = v
+                mAttributes.Value(Attribute.ToString()) = v
             End Set
         End Property
 
@@ -69,16 +67,14 @@ Namespace Global.SAFServer
     Public Class SAFConnect
         Implements ISAFConnect
 
-        Private mAttributes As New Dictionary(Of ISAFConnectAttributeEnum, Object)
+        Private mAttributes As New SAFParams
 
         Public Property Attributes(Attribute As ISAFConnectAttributeEnum) As Object Implements ISAFConnect.Attributes
             Get
-                Dim v As Object = Nothing
-                mAttributes.TryGetValue(Attribute, v)
-                Return v
+                Return mAttributes.Value(Attribute.ToString())
             End Get
             Set(v As Object)
-                mAttributes(Attribute) = v
+                mAttributes.Value(Attribute.ToString()) = v
             End Set
         End Property
     End Class

@@ -7,7 +7,7 @@ Namespace Global.Mellaria.SAF.ServFunctions
     Public Module SAFServFunctions
         ''' <summary>
         ''' The value stored in Params under Name or, with a SubName, the value under SubName in the
-        ''' Params stored under Name ("cmdYes", "Caption"). Writing a SubName creates that inner Params.
+        ''' Params stored under Name ("cmdYes", "Caption"). Writing sets the value under Name.
         ''' </summary>
         Public Property ParamsValue(Params As ISAFParams, Name As String, Optional SubName As String = "") As Object
             Get
@@ -17,12 +17,7 @@ Namespace Global.Mellaria.SAF.ServFunctions
                 Return Inner.Value(SubName)
             End Get
             Set(v As Object)
-                If SubName = "" Then
-                    Params.Value(Name) = v
-                    Exit Property
-                End If
-                If TypeOf Params.Value(Name) IsNot ISAFParams Then Params.Value(Name) = New SAFParams
-                CType(Params.Value(Name), ISAFParams).Value(SubName) = v
+                Params.Value(Name) = v
             End Set
         End Property
     End Module
