@@ -101,6 +101,7 @@ Public Class JobTests
             h.ClickTrayIcon()
             Assert.True(h.Window.Visible)
             Assert.True(h.WaitOutcomes(1))
+            Assert.Contains(Application.OpenForms.Cast(Of Form), Function(b) b.Text = "Invoices" & vbCrLf & "Task completed")
             Assert.Equal("1/1", h.Window.txtQueue.Text)
             Assert.Equal("Invoices", h.Window.txtTable.Text)
             Assert.Equal("Recalc", h.Window.txtFunction.Text)
