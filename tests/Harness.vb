@@ -35,13 +35,14 @@ Friend Class Host
 
     ''' <summary>
     ''' Adds SAFType/FuncName with ID and SessionID 0; the function's Params hold Steps and the
-    ''' names and values given. Returns the Params, with the SessionID written back.
+    ''' names and values given. Returns the SessionID written back into the Params.
     ''' </summary>
-    Public Function Add(SAFType As String, FuncName As String, ID As Integer, Steps As Integer, ParamArray FuncNamesAndValues As Object()) As ISAFParams
+    Public Function Add(SAFType As String, FuncName As String, ID As Integer, Steps As Integer, ParamArray FuncNamesAndValues As Object()) As Integer
         Dim FuncParams As ISAFParams = NewParams(FuncNamesAndValues)
         ParamsValue(FuncParams, "Steps") = Steps
-        Add = NewParams("FuncName", FuncName, "FuncParams", FuncParams, "SAFType", SAFType, "ID", ID, "SessionID", 0)
-        Action.AddAction(Add)
+        Dim Params As ISAFParams = NewParams("FuncName", FuncName, "FuncParams", FuncParams, "SAFType", SAFType, "ID", ID, "SessionID", 0)
+        Action.AddAction(Params)
+        Return ParamsValue(Params, "SessionID")
     End Function
 
     Public ReadOnly Property Window As frmAgent

@@ -23,9 +23,8 @@ Public Class JobTests
     <Fact>
     Public Sub QueueSeveralActions()
         Using h As New Host
-            Dim Added = {h.Add("Invoices", "Recalc", 1, 2), h.Add("Orders", "Close", 2, 1), h.Add("Stock", "Count", 3, 1)}
+            Dim SessionIDs = {h.Add("Invoices", "Recalc", 1, 2), h.Add("Orders", "Close", 2, 1), h.Add("Stock", "Count", 3, 1)}
             Assert.True(h.WaitOutcomes(3))
-            Dim SessionIDs = Added.Select(Function(p) CInt(ParamsValue(p, "SessionID"))).ToArray()
             Assert.DoesNotContain(0, SessionIDs)
             Assert.Equal(SessionIDs.Select(Function(id) id & " Completed Task completed"), h.Outcomes)
             Assert.Equal({"1/3", "2/3", "3/3"}, h.Queues)
@@ -36,7 +35,7 @@ Public Class JobTests
     <Fact>
     Public Sub ProgressReachesCallerAndWindow()
         Using h As New Host
-            Dim SessionID = ParamsValue(h.Add("Invoices", "Recalc", 1, 4), "SessionID")
+            Dim SessionID = h.Add("Invoices", "Recalc", 1, 4)
             Assert.True(Host.PumpUntil(Function() h.Window.lblNotifyMessage.Text = "step 2 of 4"))
             Assert.Equal(4, h.Window.safProgress.Maximum)
             Assert.InRange(h.Window.safProgress.Value, 2, 4)
@@ -48,7 +47,7 @@ Public Class JobTests
     <Fact>
     Public Sub CancelStopsTheRunningAction()
         Using h As New Host
-            Dim SessionID = ParamsValue(h.Add("Invoices", "Recalc", 1, 30), "SessionID")
+            Dim SessionID = h.Add("Invoices", "Recalc", 1, 30)
             Assert.True(Host.PumpUntil(Function() h.Window.safProgress.Value >= 1))
             h.ClickTrayIcon()
             h.Window.cmdCancel.PerformClick()
@@ -61,9 +60,9 @@ Public Class JobTests
     <Fact>
     Public Sub ServerQuestionsAnsweredWithoutUser()
         Using h As New Host
-            Dim Question = ParamsValue(h.Add("Orders", "Close", 7, 1, "Prompt", "Close the order?", "Buttons", MsgBoxStyle.YesNo), "SessionID")
-            Dim Warning = ParamsValue(h.Add("Stock", "Count", 8, 1, "Prompt", "Stock is low", "Buttons", MsgBoxStyle.Exclamation), "SessionID")
-            Dim Returned = ParamsValue(h.Add("Stock", "Count", 9, 1, "Prompt", "Stock is low", "Buttons", MsgBoxStyle.Exclamation, "ReturnID", ""), "SessionID")
+            Dim Question = h.Add("Orders", "Close", 7, 1, "Prompt", "Close the order?", "Buttons", MsgBoxStyle.YesNo)
+            Dim Warning = h.Add("Stock", "Count", 8, 1, "Prompt", "Stock is low", "Buttons", MsgBoxStyle.Exclamation)
+            Dim Returned = h.Add("Stock", "Count", 9, 1, "Prompt", "Stock is low", "Buttons", MsgBoxStyle.Exclamation, "ReturnID", "")
             Assert.True(h.WaitOutcomes(3))
             Assert.Equal({Question & " Completed Task completed", Warning & " ErrorOccured  0", Returned & " Completed Task completed"}, h.Outcomes)
             Assert.Contains("Close the order? No", h.Window.txtMessage.Text)
@@ -74,8 +73,8 @@ Public Class JobTests
     <Fact>
     Public Sub LogonFailureIsReportedForEachAction()
         Using h As New Host(User:="")
-            Dim First = ParamsValue(h.Add("Invoices", "Recalc", 1, 1), "SessionID")
-            Dim Second = ParamsValue(h.Add("Orders", "Close", 2, 1), "SessionID")
+            Dim First = h.Add("Invoices", "Recalc", 1, 1)
+            Dim Second = h.Add("Orders", "Close", 2, 1)
             Assert.True(h.WaitOutcomes(2))
             Dim Failure As String = " ErrorOccured LogonFailed" & vbCrLf & "No user name was given for test " & SAFServer.SAFServ.ErrNoUser
             Assert.Equal({First & Failure, Second & Failure}, h.Outcomes)
@@ -85,7 +84,7 @@ Public Class JobTests
     <Fact>
     Public Sub LanguageOfTheLogonInfo()
         Using h As New Host(Lang:=4)
-            Dim SessionID = ParamsValue(h.Add("Invoices", "Recalc", 1, 1), "SessionID")
+            Dim SessionID = h.Add("Invoices", "Recalc", 1, 1)
             Assert.True(h.WaitOutcomes(1))
             Assert.Equal(SessionID & " Completed Arvutamine l" & ChrW(245) & "petatud", h.Outcomes(0))
             Assert.Equal("J" & ChrW(228) & "rjekord:", h.Window.lblQueue.Text)
