@@ -52,11 +52,11 @@ Public Class SAFAction
         If dQueue Is Nothing Then
             dQueue = New Dictionary(Of Integer, ActionInfo)
         End If
-        ' Ensure an unque integer will be generated
-        If CInt(ParamsValue(Params, "SessionID")) = 0 Then
+        ' Ensure an unque integer will be generated, also in place of one already queued
+        Do While CInt(ParamsValue(Params, "SessionID")) = 0 OrElse dQueue.ContainsKey(CInt(ParamsValue(Params, "SessionID")))
             Randomize()
             ParamsValue(Params, "SessionID") = Int(Rnd() * 100000)
-        End If
+        Loop
 
         ' Add to action queue
         Dim Act As ActionInfo = New ActionInfo()

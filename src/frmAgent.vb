@@ -51,6 +51,8 @@ Friend Class frmAgent
 	End Property
 
     Private Sub frmAgent_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        ' Terminate may have disposed the icon already, and its Disposed handler cleared the field.
+        If Me.mNotifyIcon Is Nothing Then Exit Sub
         Me.mNotifyIcon.Icon = Nothing
         Me.mNotifyIcon.Visible = False
         Me.mNotifyIcon.Dispose()

@@ -83,7 +83,7 @@ Friend Class frmMsgBox
 		On Error Resume Next
         If (mButtons And 768) = MsgBoxStyle.DefaultButton1 Then
             mDefaultButton = "cmdYes"
-        ElseIf (mButtons And MsgBoxStyle.DefaultButton2) = MsgBoxStyle.DefaultButton2 Then
+        ElseIf (mButtons And 768) = MsgBoxStyle.DefaultButton2 Then
             ' tShowHelp is the 1-based slot of the Help button. When it matches the default slot,
             ' Help takes focus and the button-set choice is skipped.
             If tShowHelp = 2 Then
@@ -100,7 +100,7 @@ Friend Class frmMsgBox
                     Me.cmdCancel.Select()
                     mDefaultButton = "cmdCancel"
             End Select
-        ElseIf (mButtons And MsgBoxStyle.DefaultButton3) = MsgBoxStyle.DefaultButton3 Then
+        ElseIf (mButtons And 768) = MsgBoxStyle.DefaultButton3 Then
             If tShowHelp = 3 Then
                 Me.cmdHelp.Select()
                 mDefaultButton = "cmdHelp"

@@ -27,6 +27,8 @@ Module mdlGlobal
         ' exists.
         SAFMsgBox = dlg.Clicked
         dlg.Close()
+        ' Close does not dispose a form shown as a dialog.
+        dlg.Dispose()
         dlg = Nothing
     End Function
 End Module

@@ -157,7 +157,8 @@ SAFInit_Error:
 
     Public Sub StartWork()
 
-        On Error Resume Next
+        ' A failing server call ends the action as an error with the server's message and number.
+        On Error GoTo StartWork_Error
 
         Dim SafObj As SAFTypeLibNET.ISAFObject
         Dim ActionPars As SAFParamsTypeLib.ISAFParams
@@ -205,6 +206,10 @@ SAFInit_Error:
 
             CallBackObj = Nothing
 
+            ' An action that Notify cancelled keeps that state, whether or not the host has already
+            ' reported it.
+            If mAction.State = ActionInfo.ActionStateEnum.eCancelled OrElse mAction.State = ActionInfo.ActionStateEnum.eSkipped Then GoTo Finish
+
             ' A non-empty ReturnID marks the action completed even if a warning box set bIsError.
             ' Without ReturnID, only bIsError decides.
             If ActionPars.Exists("ReturnID") Then
@@ -224,6 +229,12 @@ SAFInit_Error:
             End If
 
         End If
+        GoTo Finish
+
+StartWork_Error:
+        mAction.ErrorNumber = Err.Number
+        mAction.ErrorDescription = Err.Description
+        mAction.State = ActionInfo.ActionStateEnum.eError
 
 Finish:
 

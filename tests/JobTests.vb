@@ -17,17 +17,27 @@ Public Class JobTests
             For Each Line As String In {"Task added (Monthly invoices)", "Task started (Monthly invoices)", "Task completed (Monthly invoices)"}
                 Assert.Contains(Line, h.Window.txtMessage.Text)
             Next
+            ' The server's function fails on a step count that it can't read.
+            h.Action.AddAction(Host.NewParams("FuncName", "Recalc", "FuncParams", Host.NewParams("Steps", "many"), "SAFType", "Invoices", "ID", 43, "SessionID", 6))
+            Assert.True(h.WaitOutcomes(2))
+            Assert.StartsWith("6 ErrorOccured Conversion from string ""many""", h.Outcomes(1))
+            Assert.EndsWith(" 13", h.Outcomes(1))
         End Using
     End Sub
 
     <Fact>
     Public Sub QueueSeveralActions()
         Using h As New Host
-            Dim SessionIDs = {h.Add("Invoices", "Recalc", 1, 2), h.Add("Orders", "Close", 2, 1), h.Add("Stock", "Count", 3, 1)}
-            Assert.True(h.WaitOutcomes(3))
+            Dim SessionIDs = {h.Add("Invoices", "Recalc", 1, 2), h.Add("Orders", "Close", 2, 1), h.Add("Stock", "Count", 3, 1), 0}
+            ' A SessionID already queued gets a new one too.
+            Dim Again = Host.NewParams("FuncName", "Close", "FuncParams", Host.NewParams("Steps", 1), "SAFType", "Orders", "ID", 4, "SessionID", SessionIDs(0))
+            h.Action.AddAction(Again)
+            SessionIDs(3) = ParamsValue(Again, "SessionID")
+            Assert.True(h.WaitOutcomes(4))
             Assert.DoesNotContain(0, SessionIDs)
+            Assert.Equal(4, SessionIDs.Distinct().Count)
             Assert.Equal(SessionIDs.Select(Function(id) id & " Completed Task completed"), h.Outcomes)
-            Assert.Equal({"1/3", "2/3", "3/3"}, h.Queues)
+            Assert.Equal({"1/4", "2/4", "3/4", "4/4"}, h.Queues)
             Assert.Contains("Task completed (Stock)", h.Window.txtMessage.Text)
         End Using
     End Sub
@@ -54,6 +64,12 @@ Public Class JobTests
             Assert.True(h.WaitOutcomes(1))
             Assert.Equal({SessionID & " Cancelled Task cancelled"}, h.Outcomes)
             Assert.True(h.Window.safProgress.Value < 10)
+            ' The caller cancels through the ActionInfo that AddAction returned.
+            Dim Act = h.Action.AddAction(Host.NewParams("FuncName", "Recalc", "FuncParams", Host.NewParams("Steps", 30), "SAFType", "Invoices", "ID", 2, "SessionID", 0))
+            Assert.True(Host.PumpUntil(Function() Act.NotifyValue >= 1))
+            Act.NotifyCancel = True
+            Assert.True(h.WaitOutcomes(2))
+            Assert.Equal(Act.SessionID & " Cancelled Task cancelled", h.Outcomes(1))
         End Using
     End Sub
 
@@ -123,6 +139,19 @@ Public Class JobTests
             h.Action.Dispose()
             Assert.False(Icon.Visible)
         End Using
+        ' The window closed after Terminate, as SAFAction's Cleanup does.
+        Dim Errors As New List(Of Exception)
+        Dim OnError As Threading.ThreadExceptionEventHandler = Sub(s, e) Errors.Add(e.Exception)
+        AddHandler Application.ThreadException, OnError
+        Using h As New Host
+            h.Add("Invoices", "Recalc", 1, 1)
+            Assert.True(h.WaitOutcomes(1))
+            h.ClickTrayIcon()
+            h.Window.Terminate()
+            h.Window.Close()
+            RemoveHandler Application.ThreadException, OnError
+            Assert.Empty(Errors)
+        End Using
     End Sub
 
     <Fact>
@@ -142,6 +171,10 @@ Public Class JobTests
             Dim Answer = CType(h.Action, ISAFCallback).MsgBox(0, "Close the order?", MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2)
             Assert.Equal(SAFMsgBoxResult.vbNo, Answer)
             Assert.Equal("&No", Shown.cmdNo.Text)
+            ' A fourth default button, which the box doesn't have, leaves the first.
+            t.Start()
+            Answer = CType(h.Action, ISAFCallback).MsgBox(0, "Close the order?", MsgBoxStyle.YesNoCancel Or 768)
+            Assert.Equal(SAFMsgBoxResult.vbYes, Answer)
         End Using
     End Sub
 
