@@ -264,7 +264,7 @@ Public Class SAFAction
                                 sCaption = Server.Translate(oAction.SAFType, SAFLanguageEnum.enuENU, UIStrings.SAFLang) & vbCrLf
                             End If
                             fAgent.SetTooltip("")
-                            fAgent.ShowBaloon(sCaption & UIStrings.SStr(UIStrings.safStrings.strCompleted), ToolTipIcon.Info)
+                            fAgent.ShowBalloon(sCaption & UIStrings.SStr(UIStrings.safStrings.strCompleted), ToolTipIcon.Info)
                             ' Marked eSkipped so later passes do not raise Completed again.
                             oAction.State = ActionInfo.ActionStateEnum.eSkipped
                         End If
@@ -291,7 +291,7 @@ Public Class SAFAction
                             sCaption = Server.Translate(oAction.SAFType, SAFLanguageEnum.enuENU, UIStrings.SAFLang) & vbCrLf
                         End If
                         fAgent.SetTooltip("")
-                        fAgent.ShowBaloon(sCaption & UIStrings.SStr(UIStrings.safStrings.strError), ToolTipIcon.Error)
+                        fAgent.ShowBalloon(sCaption & UIStrings.SStr(UIStrings.safStrings.strError), ToolTipIcon.Error)
                         oAction.State = ActionInfo.ActionStateEnum.eSkipped
                     End If
                     ' An added action starts only when the worker is free. Otherwise Continue For

@@ -39,7 +39,7 @@ Partial Class frmAgent
 		Me.safProgress = New System.Windows.Forms.ProgressBar
 		Me.lblFunction = New System.Windows.Forms.Label
 		Me.lblTable = New System.Windows.Forms.Label
-		Me.lblSessiodID = New System.Windows.Forms.Label
+		Me.lblSessionID = New System.Windows.Forms.Label
 		Me.lblQueue = New System.Windows.Forms.Label
 		Me.lblNotifyMessage = New System.Windows.Forms.Label
 		Me.cmdClear = New System.Windows.Forms.Button
@@ -172,18 +172,18 @@ Partial Class frmAgent
 		Me.lblTable.TabIndex = 5
 		Me.lblTable.Text = "Table:"
 		'
-		'lblSessiodID
+		'lblSessionID
 		'
-		Me.lblSessiodID.BackColor = System.Drawing.SystemColors.Control
-		Me.lblSessiodID.Cursor = System.Windows.Forms.Cursors.Default
-		Me.lblSessiodID.ForeColor = System.Drawing.SystemColors.ControlText
-		Me.lblSessiodID.Location = New System.Drawing.Point(150, 330)
-		Me.lblSessiodID.Name = "lblSessiodID"
-		Me.lblSessiodID.RightToLeft = System.Windows.Forms.RightToLeft.No
-		Me.lblSessiodID.Size = New System.Drawing.Size(62, 22)
-		Me.lblSessiodID.TabIndex = 4
-		Me.lblSessiodID.Text = "SessionID:"
-		Me.lblSessiodID.Visible = False
+		Me.lblSessionID.BackColor = System.Drawing.SystemColors.Control
+		Me.lblSessionID.Cursor = System.Windows.Forms.Cursors.Default
+		Me.lblSessionID.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.lblSessionID.Location = New System.Drawing.Point(150, 330)
+		Me.lblSessionID.Name = "lblSessionID"
+		Me.lblSessionID.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.lblSessionID.Size = New System.Drawing.Size(62, 22)
+		Me.lblSessionID.TabIndex = 4
+		Me.lblSessionID.Text = "SessionID:"
+		Me.lblSessionID.Visible = False
 		'
 		'lblQueue
 		'
@@ -239,7 +239,7 @@ Partial Class frmAgent
 		Me.Controls.Add(Me.safProgress)
 		Me.Controls.Add(Me.lblFunction)
 		Me.Controls.Add(Me.lblTable)
-		Me.Controls.Add(Me.lblSessiodID)
+		Me.Controls.Add(Me.lblSessionID)
 		Me.Controls.Add(Me.lblQueue)
 		Me.Controls.Add(Me.lblNotifyMessage)
 		Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -266,7 +266,7 @@ Partial Class frmAgent
 	Public WithEvents safProgress As System.Windows.Forms.ProgressBar
 	Public WithEvents lblFunction As System.Windows.Forms.Label
 	Public WithEvents lblTable As System.Windows.Forms.Label
-	Public WithEvents lblSessiodID As System.Windows.Forms.Label
+	Public WithEvents lblSessionID As System.Windows.Forms.Label
 	Public WithEvents lblQueue As System.Windows.Forms.Label
 	Public WithEvents lblNotifyMessage As System.Windows.Forms.Label
 	Public WithEvents cmdClear As System.Windows.Forms.Button

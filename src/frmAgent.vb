@@ -29,7 +29,7 @@ Friend Class frmAgent
         lblFunction.Text = UIStrings.SStr(UIStrings.safStrings.strFuncName)
         lblQueue.Text = UIStrings.SStr(UIStrings.safStrings.strQueue)
         lblTable.Text = UIStrings.SStr(UIStrings.safStrings.strTable)
-        lblSessiodID.Text = UIStrings.SStr(UIStrings.safStrings.strSessionID)
+        lblSessionID.Text = UIStrings.SStr(UIStrings.safStrings.strSessionID)
 
         cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.str_cmdCancel)
         cmdClear.Text = UIStrings.SStr(UIStrings.safStrings.str_cmdClear)
@@ -247,7 +247,7 @@ Friend Class frmAgent
         End If
         Me.mNotifyIcon.BalloonTipText = sMessage
     End Sub
-    Public Sub ShowBaloon(ByVal sMessage As String, ByVal tipIcon As ToolTipIcon)
+    Public Sub ShowBalloon(ByVal sMessage As String, ByVal tipIcon As ToolTipIcon)
 
         On Error Resume Next
 
