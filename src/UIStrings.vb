@@ -43,9 +43,7 @@ Module UIStrings
     Private strArray(,) As String
     Private m_Loaded As Boolean
     Private Sub LoadSAFStrings()
-        ' The first bound must stay equal to strzLast (27); a new enum member needs it raised,
-        ' or the lookup fails and SStr returns "".
-        ReDim strArray(27, 5) ' first dim: StrID; 2nd dim: SAFLanguage (3-5)
+        ReDim strArray(safStrings.strzLast, SAFLanguageEnum.SAFRusCyrillic) ' first dim: StrID; 2nd dim: SAFLanguage (3-5)
         Map_Str(safStrings.strYes, s_Eng:="Yes", s_Est:="Jah")
         Map_Str(safStrings.strNo, s_Eng:="No", s_Est:="Ei")
         Map_Str(safStrings.strCancel, s_Eng:="Cancel", s_Est:="Katkestatud")
@@ -82,12 +80,12 @@ Module UIStrings
     ''' </summary>
     Private Sub Map_Str(ByRef StrID As safStrings, ByRef s_Eng As String, ByRef s_Est As String, _
                 Optional ByRef s_Rus As String = "")
-        strArray(CInt(StrID), CInt(SAFLanguageEnum.SAFEngLatin)) = s_Eng
+        strArray(StrID, SAFLanguageEnum.SAFEngLatin) = s_Eng
         ' Empty Estonian or Russian texts take the English text at load time; no call passes
         ' s_Rus, so Russian is always English.
-        strArray(CInt(StrID), CInt(SAFLanguageEnum.SAFEstLatin)) = _
+        strArray(StrID, SAFLanguageEnum.SAFEstLatin) = _
             If(Len(s_Est) > 0, s_Est, s_Eng)
-        strArray(CInt(StrID), CInt(SAFLanguageEnum.SAFRusCyrillic)) = _
+        strArray(StrID, SAFLanguageEnum.SAFRusCyrillic) = _
             If(Len(s_Rus) > 0, s_Rus, s_Eng)
     End Sub
 
@@ -101,11 +99,11 @@ Module UIStrings
         If StrID > safStrings.strzFirst AndAlso StrID < safStrings.strzLast Then
             If (SAFLang >= SAFLanguageEnum.SAFEngLatin) And _
                     (SAFLang <= SAFLanguageEnum.SAFRusCyrillic) Then
-                SStr = strArray(CInt(StrID), CInt(SAFLang))
+                SStr = strArray(StrID, SAFLang)
             End If
             ' Falls back to English when SAFLang is outside the mapped languages or that entry
             ' is empty.
-            If Len(SStr) = 0 Then SStr = strArray(CInt(StrID), CInt(SAFLanguageEnum.SAFEngLatin))
+            If Len(SStr) = 0 Then SStr = strArray(StrID, SAFLanguageEnum.SAFEngLatin)
             If Not IsNothing(Tokens) Then
                 Dim li As Int32
                 ' Placeholders are replaced from the highest number down, so with 11 tokens
