@@ -128,11 +128,11 @@ Public Class SAFAction
 
         ' SAFLang is shared by UIStrings, so it sets the language of every message shown from now
         ' on.
-        UIStrings.SAFLang = CType(CInt(ParamsValue(Params, "SAFLang")), SAFLanguageEnum)
+        UIStrings.SAFLang = CType(ParamsValue(Params, "SAFLang"), SAFLanguageEnum)
         DBSource = CStr(ParamsValue(Params, "DBSource"))
         Username = CStr(ParamsValue(Params, "Username"))
         Password = CStr(ParamsValue(Params, "Password"))
-        DBType = CType(CInt(ParamsValue(Params, "DBType")), DBTypeEnum)
+        DBType = CType(ParamsValue(Params, "DBType"), DBTypeEnum)
     End Sub
 
     Private Sub Cleanup()
@@ -194,11 +194,9 @@ Public Class SAFAction
         Dim Index As Integer
         Dim NoAction As Boolean
         Dim iNotifyValue As Integer
-        Dim Act As ActionInfo
         Dim oAction As ActionInfo
 
-        For Each Act In dQueue.Values
-            oAction = Act
+        For Each oAction In dQueue.Values
 
             ' If Cancel is requested, wait for completion before showing next action
             If oAction.State = ActionInfo.ActionStateEnum.eStarted Then
@@ -300,7 +298,7 @@ Public Class SAFAction
                         fAgent.AllCompleted = False
                         NoAction = False
                         If mWorker.IsReady Then
-                            mWorker.SetActionInfo(Act)
+                            mWorker.SetActionInfo(oAction)
 
                             fAgent.Value = 0
                             fAgent.Max = 0
