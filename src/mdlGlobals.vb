@@ -265,7 +265,7 @@ Finish:
 
         ' Exclamation boxes are answered OK without a user and mark the action as failed.
         If (Buttons And SAFMsgBoxStyle.vbExclamation) = SAFMsgBoxStyle.vbExclamation Then
-            If (Buttons And 0) = 0 Then
+            If (Buttons And SAFMsgBoxStyle.vbOKOnly) = SAFMsgBoxStyle.vbOKOnly Then
                 bIsError = True
                 iRes = SAFMsgBoxResult.vbOK
                 mAction.MsgBoxMessage = Prompt & " OK"
@@ -278,7 +278,7 @@ Finish:
         ' the prompt so the host can report it.
         If (Buttons And SAFMsgBoxStyle.vbYesNo) = SAFMsgBoxStyle.vbYesNo OrElse (Buttons And SAFMsgBoxStyle.vbYesNoCancel) = SAFMsgBoxStyle.vbYesNoCancel Then
             iRes = SAFMsgBoxResult.vbNo
-        ElseIf (Buttons And SAFMsgBoxStyle.vbOKCancel) = SAFMsgBoxStyle.vbOKCancel OrElse (Buttons And 0) = 0 Then
+        ElseIf (Buttons And SAFMsgBoxStyle.vbOKCancel) = SAFMsgBoxStyle.vbOKCancel OrElse (Buttons And SAFMsgBoxStyle.vbOKOnly) = SAFMsgBoxStyle.vbOKOnly Then
             iRes = SAFMsgBoxResult.vbOK
         End If
 
