@@ -198,20 +198,12 @@ NotFound:
         Dim maxClientHeight As Integer
         Dim promptLeft As Integer
         Dim textSize As System.Drawing.Size
-        Dim ButtonWidth As Integer
-        Dim ButtonHeight As Integer
-        Dim ButtonSpacing As Integer
-        Dim whiteSpace As Integer
         Dim temp2 As String = ""
         mButtons = Buttons 'buttonValue
         reportSet = ((Buttons And MB_ICONMASK) <> 0) 'icon requested
         mParams = Params
-        ButtonWidth = c_btnWidth
-        ButtonHeight = c_btnHeight
         nBtn = 0
         buttonCount = 0
-        whiteSpace = c_whiteSpace
-        ButtonSpacing = c_btnSpacing
         ' Button sets 6 and 7 have no standard meaning and fall back to a single OK button.
         Select Case (Buttons And 7)
             Case MsgBoxStyle.OkOnly, 6, 7
@@ -353,10 +345,10 @@ NotFound:
         End If
         Me.chkDontDisplay.Visible = showDNDisplay
         'width of button row
-        maxButtonWidth = (buttonCount * ButtonWidth) + ((buttonCount - 1) * ButtonSpacing)
+        maxButtonWidth = (buttonCount * c_btnWidth) + ((buttonCount - 1) * c_btnSpacing)
         If reportSet Then
             ' 32 is the icon size; the icon column plus its gap is 32 + 14 = 46 wide.
-            iconLeft = 32 + whiteSpace
+            iconLeft = 32 + c_whiteSpace
             maxTopBorder = 32
         End If
         Me.lblPrompt.AutoSize = True
@@ -408,17 +400,17 @@ NotFound:
         If maxClientWidth > maxButtonWidth Then
             ' This centres the button row under the wider content. For example, content 300 and
             ' two buttons (176) give 14 + (300 - 176)/2 = 76.
-            promptLeft = CInt(whiteSpace + (maxClientWidth - maxButtonWidth) / 2)
+            promptLeft = CInt(c_whiteSpace + (maxClientWidth - maxButtonWidth) / 2)
         Else
-            promptLeft = whiteSpace
+            promptLeft = c_whiteSpace
         End If
         With Me
             ' The width is the content plus a 14 margin on each side, plus 6 for the dialog
             ' border.
-            .Width = If(maxClientWidth > maxButtonWidth, maxClientWidth + 2 * whiteSpace, maxButtonWidth + 2 * whiteSpace) + 6
+            .Width = If(maxClientWidth > maxButtonWidth, maxClientWidth + 2 * c_whiteSpace, maxButtonWidth + 2 * c_whiteSpace) + 6
             ' The non-client height is added so the client area fits the prompt, the buttons and
             ' three margins. The checkbox row adds 28 more.
-            .Height = maxClientHeight + ButtonHeight + 3 * whiteSpace + (Me.Height - Me.ClientRectangle.Height) + If(showDNDisplay, (2 * whiteSpace), 0)
+            .Height = maxClientHeight + c_btnHeight + 3 * c_whiteSpace + (Me.Height - Me.ClientRectangle.Height) + If(showDNDisplay, (2 * c_whiteSpace), 0)
         End With
         If VB.Len(Title) > 0 Then
             Me.Text = Title
@@ -427,50 +419,50 @@ NotFound:
             ' A prompt shorter than the icon is centred on the icon. For example, height 20 gives
             ' a top of 14 + (32 - 20)/2 = 20.
             If lblPrompt.Height < maxTopBorder Then
-                iconTop = whiteSpace
-                yBtn = maxTopBorder + 2 * whiteSpace
-                Call lblPrompt.SetBounds(whiteSpace + iconLeft, CInt(whiteSpace + (maxTopBorder - lblPrompt.Height) / 2), 0, 0, BoundsSpecified.Location)
+                iconTop = c_whiteSpace
+                yBtn = maxTopBorder + 2 * c_whiteSpace
+                Call lblPrompt.SetBounds(c_whiteSpace + iconLeft, CInt(c_whiteSpace + (maxTopBorder - lblPrompt.Height) / 2), 0, 0, BoundsSpecified.Location)
 
                 Call txtPrompt.SetBounds(lblPrompt.Left, lblPrompt.Top, lblPrompt.Width, lblPrompt.Height)
                 Call txtPromptS.SetBounds(lblPrompt.Left, lblPrompt.Top, lblPrompt.Width, lblPrompt.Height)
             Else
                 ' A taller prompt has the icon centred beside it. For example, height 100 gives an
                 ' icon top of (100 - 32)/2 + 14 = 48.
-                iconTop = CInt((maxClientHeight - maxTopBorder) / 2 + whiteSpace)
-                yBtn = maxClientHeight + 2 * whiteSpace
-                Call lblPrompt.SetBounds(whiteSpace + iconLeft, whiteSpace, 0, 0, BoundsSpecified.Location)
+                iconTop = CInt((maxClientHeight - maxTopBorder) / 2 + c_whiteSpace)
+                yBtn = maxClientHeight + 2 * c_whiteSpace
+                Call lblPrompt.SetBounds(c_whiteSpace + iconLeft, c_whiteSpace, 0, 0, BoundsSpecified.Location)
 
                 Call txtPrompt.SetBounds(lblPrompt.Left, lblPrompt.Top, lblPrompt.Width, lblPrompt.Height)
                 Call txtPromptS.SetBounds(lblPrompt.Left, lblPrompt.Top, lblPrompt.Width, lblPrompt.Height)
             End If
         Else
-            Call lblPrompt.SetBounds(whiteSpace, whiteSpace, 0, 0, BoundsSpecified.Location)
+            Call lblPrompt.SetBounds(c_whiteSpace, c_whiteSpace, 0, 0, BoundsSpecified.Location)
 
             Call txtPrompt.SetBounds(lblPrompt.Left, lblPrompt.Top, lblPrompt.Width, lblPrompt.Height)
             Call txtPromptS.SetBounds(lblPrompt.Left, lblPrompt.Top, lblPrompt.Width, lblPrompt.Height)
 
-            yBtn = maxClientHeight + 2 * whiteSpace
+            yBtn = maxClientHeight + 2 * c_whiteSpace
         End If
         If Me.showDNDisplay Then
             ' The checkbox lines up with the button row when there are several buttons, and under
             ' the prompt otherwise.
             Call chkDontDisplay.SetBounds(If(buttonCount > 1, promptLeft, lblPrompt.Left), yBtn, 0, 0, BoundsSpecified.Location)
-            yBtn = yBtn + 2 * whiteSpace
+            yBtn = yBtn + 2 * c_whiteSpace
         End If
 
         If (maxButtonIndex > 0) Then
             ' The x position of a slot is promptLeft + (slot - 1) * 91, where 91 is the 85 button
             ' width plus 6 spacing.
-            Call cmdYes.SetBounds(promptLeft + ((maxButtonIndex - 1) * (ButtonWidth + ButtonSpacing)), yBtn, ButtonWidth, ButtonHeight)
+            Call cmdYes.SetBounds(promptLeft + ((maxButtonIndex - 1) * (c_btnWidth + c_btnSpacing)), yBtn, c_btnWidth, c_btnHeight)
         End If
         If (nBtn > 0) Then
-            Call cmdNo.SetBounds(promptLeft + ((nBtn - 1) * (ButtonWidth + ButtonSpacing)), yBtn, ButtonWidth, ButtonHeight)
+            Call cmdNo.SetBounds(promptLeft + ((nBtn - 1) * (c_btnWidth + c_btnSpacing)), yBtn, c_btnWidth, c_btnHeight)
         End If
         If (xBtn > 0) Then
-            Call cmdCancel.SetBounds(promptLeft + ((xBtn - 1) * (ButtonWidth + ButtonSpacing)), yBtn, ButtonWidth, ButtonHeight)
+            Call cmdCancel.SetBounds(promptLeft + ((xBtn - 1) * (c_btnWidth + c_btnSpacing)), yBtn, c_btnWidth, c_btnHeight)
         End If
         If tShowHelp > 0 Then
-            Call cmdHelp.SetBounds(promptLeft + ((tShowHelp - 1) * (ButtonWidth + ButtonSpacing)), yBtn, ButtonWidth, ButtonHeight)
+            Call cmdHelp.SetBounds(promptLeft + ((tShowHelp - 1) * (c_btnWidth + c_btnSpacing)), yBtn, c_btnWidth, c_btnHeight)
         End If
         ' Buttons is stored again because the OK-only and Yes/No cases may have added an implied
         ' icon bit. Paint and Activated read mButtons, so they must see the final value.
