@@ -184,23 +184,23 @@ NotFound:
 	End Sub
 
     Friend Sub ShowBox(ByVal Prompt As String, Optional ByVal Buttons As SAFMsgBoxStyle = 0, Optional ByVal Title As String = "", Optional ByVal Helpfile As String = "", Optional ByVal Context As Integer = 0, Optional ByVal Params As ISAFParams = Nothing)
-        Dim reportSet As Boolean
+        Dim iconSet As Boolean
         Dim buttonCount As Integer
         Dim iconLeft As Integer
-        Dim reportFlag As Boolean
+        Dim scrollPrompt As Boolean
         Dim yBtn As Integer
         Dim xBtn As Integer
         Dim nBtn As Integer
         Dim maxButtonWidth As Integer
-        Dim maxButtonIndex As Integer
+        Dim yesBtn As Integer
         Dim maxTopBorder As Integer
         Dim maxClientWidth As Integer
         Dim maxClientHeight As Integer
         Dim promptLeft As Integer
         Dim textSize As System.Drawing.Size
-        Dim temp2 As String = ""
+        Dim promptText As String = ""
         mButtons = Buttons 'buttonValue
-        reportSet = ((Buttons And MB_ICONMASK) <> 0) 'icon requested
+        iconSet = ((Buttons And MB_ICONMASK) <> 0)
         mParams = Params
         nBtn = 0
         buttonCount = 0
@@ -213,15 +213,15 @@ NotFound:
                 Me.cmdYes.Tag = SAFMsgBoxResult.ssmboxOK
                 Me.cmdNo.Visible = False
                 Me.cmdCancel.Visible = False
-                ' maxButtonIndex, nBtn and xBtn are 1-based slot positions of the Yes, No and
+                ' yesBtn, nBtn and xBtn are 1-based slot positions of the Yes, No and
                 ' Cancel buttons in the row. A slot of 0 leaves that button where the designer put
                 ' it.
-                maxButtonIndex = 1
+                yesBtn = 1
                 ' An OK-only box with no icon bits gets the Information icon. The Yes/No case
                 ' below gets Question in the same way.
-                If reportSet = False Then
+                If iconSet = False Then
                     Buttons = Buttons Or MsgBoxStyle.Information
-                    reportSet = True
+                    iconSet = True
                 End If
                 mDefaultButton = "cmdYes"
                 ' With one button, Escape also triggers OK.
@@ -236,7 +236,7 @@ NotFound:
                 Me.CancelButton = Me.cmdCancel
                 Me.cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxCancel)
                 Me.cmdCancel.Tag = SAFMsgBoxResult.ssmboxCancel
-                maxButtonIndex = 1
+                yesBtn = 1
                 xBtn = 2
                 mDefaultButton = "cmdYes"
             Case MsgBoxStyle.AbortRetryIgnore 'vbAbortRetryIgnore
@@ -250,7 +250,7 @@ NotFound:
                 Me.cmdCancel.Visible = True
                 Me.cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxIgnore)
                 Me.cmdCancel.Tag = MsgBoxResult.Ignore
-                maxButtonIndex = 1
+                yesBtn = 1
                 nBtn = 2
                 xBtn = 3
             Case MsgBoxStyle.YesNoCancel 'vbYesNoCancel
@@ -265,7 +265,7 @@ NotFound:
                 Me.CancelButton = Me.cmdCancel
                 Me.cmdCancel.Text = UIStrings.SStr(UIStrings.safStrings.strmboxCancel)
                 Me.cmdCancel.Tag = SAFMsgBoxResult.ssmboxCancel
-                maxButtonIndex = 1
+                yesBtn = 1
                 nBtn = 2
                 xBtn = 3
             Case MsgBoxStyle.YesNo 'vbYesNo
@@ -278,11 +278,11 @@ NotFound:
                 Me.cmdNo.Tag = SAFMsgBoxResult.ssmboxNo
                 Me.cmdCancel.Visible = False
                 Me.CancelButton = Me.cmdCancel
-                maxButtonIndex = 1
+                yesBtn = 1
                 nBtn = 2
-                If reportSet = False Then
+                If iconSet = False Then
                     Buttons = Buttons Or MsgBoxStyle.Question
-                    reportSet = True
+                    iconSet = True
                 End If
             Case MsgBoxStyle.RetryCancel 'vbRetryCancel
                 buttonCount = 2
@@ -346,40 +346,40 @@ NotFound:
         Me.chkDontDisplay.Visible = showDNDisplay
         'width of button row
         maxButtonWidth = (buttonCount * c_btnWidth) + ((buttonCount - 1) * c_btnSpacing)
-        If reportSet Then
+        If iconSet Then
             ' 32 is the icon size; the icon column plus its gap is 32 + 14 = 46 wide.
             iconLeft = 32 + c_whiteSpace
             maxTopBorder = 32
         End If
         Me.lblPrompt.AutoSize = True
-        temp2 = Prompt
+        promptText = Prompt
         'removed /r/n from beginning of prompt
-        Do While VB.Left(temp2, 2) = vbCrLf
-            temp2 = VB.Right(temp2, Len(temp2) - 2)
+        Do While VB.Left(promptText, 2) = vbCrLf
+            promptText = VB.Right(promptText, Len(promptText) - 2)
         Loop
         'removed /r/n from end of prompt
-        Do While VB.Right(temp2, 2) = vbCrLf
-            temp2 = VB.Left(temp2, Len(temp2) - 2)
+        Do While VB.Right(promptText, 2) = vbCrLf
+            promptText = VB.Left(promptText, Len(promptText) - 2)
         Loop
         'replaced All, with , ' to word wrap in label
-        temp2 = Replace(temp2, ", ", ",")
+        promptText = Replace(promptText, ", ", ",")
         ' The first Replace turns ", " into ","; this one turns every "," into ", ". Every comma
         ' is then followed by at least one space, giving the label a word-break point. For
         ' example, "a,b, c" becomes "a, b, c".
-        temp2 = Replace(temp2, ",", ", ")
+        promptText = Replace(promptText, ",", ", ")
 
         'SET TEXT
-        Me.lblPrompt.Text = temp2
-        Me.txtPrompt.Text = temp2
-        Me.txtPromptS.Text = temp2
+        Me.lblPrompt.Text = promptText
+        Me.txtPrompt.Text = promptText
+        Me.txtPromptS.Text = promptText
 
         ' The AutoSized label width is the unwrapped single-line width. If it is over 500, the
         ' text is re-measured with word wrapping inside a 500-wide box. Otherwise the natural size
         ' is kept.
         If Me.lblPrompt.Width > c_maxLWidth Then
-            textSize = System.Windows.Forms.TextRenderer.MeasureText(temp2, Me.lblPrompt.Font, New System.Drawing.Size(c_maxLWidth, 0), System.Windows.Forms.TextFormatFlags.WordBreak Or System.Windows.Forms.TextFormatFlags.TextBoxControl)
+            textSize = System.Windows.Forms.TextRenderer.MeasureText(promptText, Me.lblPrompt.Font, New System.Drawing.Size(c_maxLWidth, 0), System.Windows.Forms.TextFormatFlags.WordBreak Or System.Windows.Forms.TextFormatFlags.TextBoxControl)
         Else
-            textSize = System.Windows.Forms.TextRenderer.MeasureText(temp2, Me.lblPrompt.Font, New System.Drawing.Size(0, 0), System.Windows.Forms.TextFormatFlags.TextBoxControl)
+            textSize = System.Windows.Forms.TextRenderer.MeasureText(promptText, Me.lblPrompt.Font, New System.Drawing.Size(0, 0), System.Windows.Forms.TextFormatFlags.TextBoxControl)
         End If
 
         'set text field size
@@ -390,10 +390,10 @@ NotFound:
 
         'height of text control
         If lblPrompt.Height > c_maxLHeight Then
-            ' A prompt taller than 400 is clipped to 400. reportFlag then switches the display to
+            ' A prompt taller than 400 is clipped to 400. scrollPrompt then switches the display to
             ' txtPromptS, which has a vertical scroll bar.
             lblPrompt.Height = c_maxLHeight
-            reportFlag = True
+            scrollPrompt = True
         End If
         maxClientWidth = iconLeft + lblPrompt.Width
         maxClientHeight = If(lblPrompt.Height > maxTopBorder, lblPrompt.Height, maxTopBorder)
@@ -450,10 +450,10 @@ NotFound:
             yBtn = yBtn + 2 * c_whiteSpace
         End If
 
-        If (maxButtonIndex > 0) Then
+        If (yesBtn > 0) Then
             ' The x position of a slot is promptLeft + (slot - 1) * 91, where 91 is the 85 button
             ' width plus 6 spacing.
-            Call cmdYes.SetBounds(promptLeft + ((maxButtonIndex - 1) * (c_btnWidth + c_btnSpacing)), yBtn, c_btnWidth, c_btnHeight)
+            Call cmdYes.SetBounds(promptLeft + ((yesBtn - 1) * (c_btnWidth + c_btnSpacing)), yBtn, c_btnWidth, c_btnHeight)
         End If
         If (nBtn > 0) Then
             Call cmdNo.SetBounds(promptLeft + ((nBtn - 1) * (c_btnWidth + c_btnSpacing)), yBtn, c_btnWidth, c_btnHeight)
@@ -474,7 +474,7 @@ NotFound:
         ' prompt in the label. Every other style uses a read-only text box.
         If (Buttons And 48) = MsgBoxStyle.Question Then
             Me.lblPrompt.Visible = True 'show label prompt for questions
-        ElseIf reportFlag Then
+        ElseIf scrollPrompt Then
             Me.txtPromptS.Visible = True
         Else
             Me.txtPrompt.Visible = True
