@@ -52,7 +52,7 @@ Public Class SAFAction
         If dQueue Is Nothing Then
             dQueue = New Dictionary(Of Integer, ActionInfo)
         End If
-        ' Ensure an unque integer will be generated, also in place of one already queued
+        ' Ensure a unique integer will be generated, also in place of one already queued
         Do While CInt(ParamsValue(Params, "SessionID")) = 0 OrElse dQueue.ContainsKey(CInt(ParamsValue(Params, "SessionID")))
             Randomize()
             ParamsValue(Params, "SessionID") = Int(Rnd() * 100000)
