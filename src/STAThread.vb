@@ -44,6 +44,8 @@ Public Class STAThread
     End Sub
 
     Private Sub Initialize(sender As Object, e As EventArgs)
+        ' Under Mono, Idle is raised by every thread's message loop; only this thread's counts.
+        If Thread.CurrentThread IsNot t Then Exit Sub
         ' Idle first fires once Application.Run is pumping, when Current is the context that Run
         ' installed. The handler is removed so ctx is captured only once.
         ctx = System.Threading.SynchronizationContext.Current
